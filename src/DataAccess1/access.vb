@@ -23,7 +23,7 @@ Public Class access
         ' empty file if none exists, and ReadLine then returns Nothing, which VB treats as equal
         ' to "".
         If servername = "" Then
-            Dim fs01 As New IO.FileStream(Application.StartupPath & " \data.dat", IO.FileMode.OpenOrCreate)
+            Dim fs01 As New IO.FileStream(Application.StartupPath & "\data.dat", IO.FileMode.OpenOrCreate)
             Dim sr01 As New System.IO.StreamReader(fs01)
             sr01.BaseStream.Seek(0, IO.SeekOrigin.Begin)
             servername = sr01.ReadLine()
@@ -33,7 +33,7 @@ Public Class access
         ' With no server name, the password file is not read at all.
         If servername = "" Then Return
         If sapass = "" Then
-            Dim fs As New IO.FileStream(Application.StartupPath & " \pass.dat", IO.FileMode.OpenOrCreate)
+            Dim fs As New IO.FileStream(Application.StartupPath & "\pass.dat", IO.FileMode.OpenOrCreate)
             Dim sr As New System.IO.StreamReader(fs)
             sr.BaseStream.Seek(0, IO.SeekOrigin.Begin)
             sapass = sr.ReadLine()
