@@ -78,7 +78,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub StatementsOnMasterRun()
-        Call New DataAccess1.access().conect_master()
+        a.conect_master()
         Assert.True(a.dastor_master("CREATE DATABASE made"))
         a.dastor_masternoerror("CREATE DATABASE made2")
         Assert.Equal(2, a.filldatatable_master("SELECT name FROM master.dbo.sysdatabases where name like 'made%'").Rows.Count)

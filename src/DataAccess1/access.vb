@@ -251,19 +251,20 @@ Public Class access
 
         conec.ConnectionString = "Server=" & servername & ";Initial Catalog=master;User ID=sa;Password=" & sapass & " ;Connection Timeout=120"
         conec.Open()
-
+        disconect()
+        Return True
     End Function
     Public Function dastor_masternoerror(ByVal strsql As String) As Boolean
 
         conec.ConnectionString = "Data Source=" & servername & ";Initial Catalog=master;User ID=sa;Password=" & sapass & " ;Connection Timeout=120"
         conec.Open()
-
+        dastor_masternoerror = True
         Try
             com.CommandTimeout = 600
             com.CommandText = strsql
             com.ExecuteNonQuery()
         Catch ex As Exception
-
+            dastor_masternoerror = False
         End Try
         disconect()
 
