@@ -13,10 +13,10 @@ Public Class date_up
             With griddrug
                 .Rows.Add()
                 .Item(0, i).Value = i + 1
-                .Item(1, i).Value = table(i)("name").ToString + "-" + table(i)("id").ToString
-                .Item(2, i).Value = table(i)("mablagh").ToString
+                .Item(1, i).Value = table.Rows(i)("name").ToString + "-" + table.Rows(i)("id").ToString
+                .Item(2, i).Value = table.Rows(i)("mablagh").ToString
 
-                .Item(3, i).Value = table(i)("date").ToString
+                .Item(3, i).Value = table.Rows(i)("date").ToString
             End With
         Next
     End Sub

@@ -48,7 +48,7 @@ Public Class JobTests
     <Fact>
     Public Sub FilldatatableGivesRowsAMessageOrThrows()
         a.dastorbank("insert into daro values (30, 'c')")
-        Assert.Equal("c", a.filldatatable("select name from daro where id = 30")(0)("name"))
+        Assert.Equal("c", a.filldatatable("select name from daro where id = 30").Rows(0)("name"))
         Dim table As DataTable = Nothing
         Assert.Equal(1, StandIn.Boxes(Sub() table = a.filldatatable("select * from nothere")))
         Assert.Equal(0, table.Rows.Count)
@@ -71,9 +71,9 @@ Public Class JobTests
 
     <Fact>
     Public Sub OtherDatabasesGiveTheirRows()
-        Assert.Equal("master_data", a.filldatatable_master("select name from sysfiles")(0)("name"))
-        Assert.Equal("sal_data", a.filldatatable_sal("select name from sysfiles")(0)("name"))
-        Assert.Equal("harasy2_data", a.filldatatable_harasy2("select name from sysfiles")(0)("name"))
+        Assert.Equal("master_data", a.filldatatable_master("select name from sysfiles").Rows(0)("name"))
+        Assert.Equal("sal_data", a.filldatatable_sal("select name from sysfiles").Rows(0)("name"))
+        Assert.Equal("harasy2_data", a.filldatatable_harasy2("select name from sysfiles").Rows(0)("name"))
     End Sub
 
     <Fact>
@@ -104,7 +104,7 @@ Public Class JobTests
         Dim restored As Boolean
         Assert.Equal(4, StandIn.Boxes(Sub() restored = a.restor(file, "harasy1")))
         Assert.True(restored)
-        Assert.Equal("from harasy", a.filldatatable_harasy1("select name from daro where id = 60")(0)("name"))
+        Assert.Equal("from harasy", a.filldatatable_harasy1("select name from daro where id = 60").Rows(0)("name"))
         Assert.Equal(5, StandIn.Boxes(Sub() restored = a.restor(file, "sal")))
         Assert.False(restored)
     End Sub

@@ -189,7 +189,7 @@ Public Class access
         ' Single-user mode with rollback drops other connections so that RESTORE ... REPLACE can
         ' take the database.
         dastor_master("ALTER DATABASE " & nameId & " SET SINGLE_USER WITH ROLLBACK IMMEDIATE")
-        Dim file As String = tb(0)("filename").ToString
+        Dim file As String = tb.Rows(0)("filename").ToString
         Dim dir As String = IO.Path.GetDirectoryName(file)
         ' The log goes beside the data file. For example, C:\Data\harasy1.mdf with namebank
         ' harasy1 gives C:\Data\harasy1_log.log.
