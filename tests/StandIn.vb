@@ -5,7 +5,6 @@
 Public Class StandIn
     Implements IDisposable
     Public ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-    Public ReadOnly Port As String
     ReadOnly server As Process
 
     Public Sub New()
@@ -14,8 +13,7 @@ Public Class StandIn
         Dim info As New ProcessStartInfo("dotnet", String.Join(" ", IO.Path.Combine(root, "stubs/bin/Debug/net10.0/SqlServerStandIn.dll"), Folder, "1234", "0",
             "harasy=" & schema, "harasy1=" & schema, "harasy2=" & schema, "sal=" & schema)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         server = Process.Start(info)
-        Port = server.StandardOutput.ReadLine().Split(","c)(1)
-        servername = "127.0.0.1," & Port
+        servername = "127.0.0.1," & server.StandardOutput.ReadLine().Split(","c)(1)
         sapass = "1234"
     End Sub
 
