@@ -3,9 +3,8 @@ Public Class date_up
     Dim rsdata As New DataAccess1.access
 
     Private Sub bu_viwe_Click(sender As Object, e As EventArgs) Handles bu_viwe.Click
-        Dim table As New DataTable
         ' Doubling single quotes keeps each typed date inside its SQL string literal.
-        table = rsdata.filldatatable("select *,da.name from sabeghe sa left join daro da on sa.id=da.id where date between '" & MaskedTextBox1.Text.Replace("'", "''") & "' and '" & MaskedTextBox2.Text.Replace("'", "''") & "'")
+        Dim table As DataTable = rsdata.filldatatable("select *,da.name from sabeghe sa left join daro da on sa.id=da.id where date between '" & MaskedTextBox1.Text.Replace("'", "''") & "' and '" & MaskedTextBox2.Text.Replace("'", "''") & "'")
 
         ' Clearing first makes row i the one just added, which Item(column, i) below relies on.
         griddrug.Rows.Clear()

@@ -178,10 +178,9 @@ Public Class access
         Dim nameId As String = "[" & Replace(namebank, "]", "]]") & "]"
         Dim adresSql As String = Replace(adres, "'", "''")
 
-        Dim tb As New DataTable
         ' The target database must already exist, because its file path is taken from here. If it
         ' is missing, End stops the whole application.
-        tb = filldatatable_master("SELECT name,filename FROM master.dbo.sysdatabases where name='" & nameSql & "'")
+        Dim tb As DataTable = filldatatable_master("SELECT name,filename FROM master.dbo.sysdatabases where name='" & nameSql & "'")
         If tb.Rows.Count = 0 Then
             MsgBox("مشکل در بارگزاري با پشتيبان تماس بگيريد")
             End
